@@ -1,0 +1,40 @@
+Imports System.Windows.Forms
+Imports dllCommon_cj
+
+
+Public Class modUniqueId
+    Public Shared Function UniqueStr() As String
+        Dim lValue As Long = namEnvironment.UniqueLong
+        Return UniqueStr2(lValue)
+    End Function
+    ''' <summary>
+    ''' The prefix is the last 6 characters of the registration number, or a random number below
+    ''' 1,000,000 if it is shorter. The suffix is random below 100,000. All parts are in base
+    ''' 36.
+    ''' </summary>
+    Public Shared Function UniqueStr2(ByVal nValue As Long) As String
+        Dim cRtn As String
+        Dim cPre As String
+        Dim cMid As String
+        Dim cSuf As String
+        Dim nSuiab6 As Integer = 0
+        Dim cZchm As String = claZchm.GetZCHM1()
+        If cZchm.Length >= 6 Then
+            nSuiab6 = Val(cZchm.Substring(cZchm.Length - 6))
+        Else
+            nSuiab6 = Int(Rnd() * 1000000)
+        End If
+        cPre = namEnvironment.Base10ToBase(nSuiab6, 36)
+        cMid = namEnvironment.Base10ToBase(nValue, 36)
+
+        nSuiab6 = Int(Rnd() * 100000)
+        cSuf = namEnvironment.Base10ToBase(nSuiab6, 36)
+        cRtn = cPre & cMid & cSuf
+        ' A long middle part pushes the suffix, and possibly part of the middle, past 18
+        ' characters, where it is cut.
+        If cRtn.Length > 18 Then
+            cRtn = cRtn.Substring(0, 18)
+        End If
+        Return cRtn
+    End Function
+End Class
