@@ -972,6 +972,11 @@ Public Class DatumDea_
         Return ""
     End Function
 
+    '是否是本地表名（项目代号）：三位数字，如"001"
+    Private Shared Function z_IsBmc(ByVal cText As String) As Boolean
+        Return cText Like "###"
+    End Function
+
 #End Region
 
 #Region "取附件文件信息 cRelaFiles/GetRelaFj"

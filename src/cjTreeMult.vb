@@ -45,6 +45,7 @@ Public Class cjTreeMult
         Me.za_wjfl(0) = ""
         Me.za_wjfl(1) = ""
         Me.Nodes.Clear()
+        Me.zn_FlLens = 0
         If oWj2View Is Nothing Then Exit Sub
         If oWj2View.Count = 0 Then Exit Sub
 

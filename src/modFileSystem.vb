@@ -363,7 +363,7 @@ Public Class modFileSystem
         ElseIf nDetail = DatumOperDetail.RenameFile Then
             ' A rename needs only the new bare name, e.g. "b.doc" gives "b.doc.htm".
             cFjFile_Targe = z_GetPrevName(cTargetF)
-        ElseIf nDetail = DatumOperDetail.CopyFile Then
+        ElseIf nDetail = DatumOperDetail.CopyFile OrElse nDetail = DatumOperDetail.MoveFile Then
             Dim cFjFilePath As String = System.IO.Path.GetDirectoryName(cTargetF) '附件的路径
             Dim cFjName As String = System.IO.Path.GetFileName(cTargetF)
             Dim cFjName_Pre As String = z_GetPrevName(cFjName)
