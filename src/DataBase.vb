@@ -267,21 +267,21 @@ Public Class DataBase
                 cFieldNamesTmp = ""
             End If
 
-            If Type.GetTypeCode(oRow(cFieldName).GetType) = TypeCode.String Then
+            If Type.GetTypeCode(oRow.Table.Columns(cFieldName).DataType) = TypeCode.String Then
                 If oRow.Item(cFieldName) Is DBNull.Value Then
                     cInsertFdValues = cInsertFdValues & "'', "
                 Else
                     cInsertFdValues = cInsertFdValues & "'" & oRow.Item(cFieldName).Trim.Replace("'", "''") & "', "
                 End If
 
-            ElseIf Type.GetTypeCode(oRow(cFieldName).GetType) = TypeCode.DateTime Then
+            ElseIf Type.GetTypeCode(oRow.Table.Columns(cFieldName).DataType) = TypeCode.DateTime Then
                 If oRow.Item(cFieldName) Is DBNull.Value Then
                     cInsertFdValues = cInsertFdValues & "'1900-01-01', "
                 Else
                     cInsertFdValues = cInsertFdValues & "'" & DateToStr_s(oRow.Item(cFieldName)) & "', "
                 End If
 
-            ElseIf Type.GetTypeCode(oRow(cFieldName).GetType) = TypeCode.Boolean Then
+            ElseIf Type.GetTypeCode(oRow.Table.Columns(cFieldName).DataType) = TypeCode.Boolean Then
                 If oRow.Item(cFieldName) Is DBNull.Value Then
                     cInsertFdValues = cInsertFdValues & "0, "
                 ElseIf oRow.Item(cFieldName) Then

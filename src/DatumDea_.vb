@@ -286,6 +286,7 @@ Public Class DatumDea_
             If n2 > 0 Then
                 Return cRight.Substring(0, n2)
             End If
+            Return cRight
         End If
         Return ""
     End Function
@@ -644,7 +645,7 @@ Public Class DatumDea_
                 Dim cSelCommand2 As String = "Select " & cTopComm2 & " " & cKeyFieldName & " From " & cWj1Name1 _
                        & " Where " & cWher_sql & " ORDER BY " & cSort_sql
                 cResult = "Select " & cTopComm & " " & cFieldList1 & " From " & cWj1Name1 _
-                    & " Where " & cWher_sql & " AND (" & cKeyFieldName & " NOT IN (" & cSelCommand2 & "))" _
+                    & " Where (" & cWher_sql & ") AND (" & cKeyFieldName & " NOT IN (" & cSelCommand2 & "))" _
                     & " ORDER BY " & cSort_sql
             End If
         End If
@@ -1124,7 +1125,7 @@ Public Class DatumDea_
         If Not aFlfw Is Nothing AndAlso aFlfw.Length > 0 Then
             For i = 0 To aFlfw.Length - 1
                 Dim bbb As String = "," & aFlfw(i)
-                Dim cFilter As String = "','+wjfl Like '%" & z_ChecLikeStri(bbb, "$"c) & "%' Escape '$'"
+                Dim cFilter As String = "','+wjfl Like '%" & bbb & "%'"
                 Dim aRow() As DataRow = oWj2Table.Select(cFilter)
                 If Not aRow Is Nothing AndAlso aRow.Length > 0 Then
                     For j = 0 To aRow.Length - 1

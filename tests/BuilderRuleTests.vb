@@ -72,10 +72,10 @@ Public Class BuilderRuleTests
     <Fact> Public Sub GetWj1SqlComm_00_PagesMdfWithTopThenNotInAndSdfWithOffset()
         Assert.Equal("Select Top (10) * From wj1_002 Where 1=1 ORDER BY rqsj DESC",
                      DatumDea_.GetWj1SqlComm_00(SjkTYpe.mdf, "wj1_002", "*", "1=1", "", 1, 10))
-        Assert.Equal("Select Top (10) * From wj1_002 Where 1=1 AND (RQSJ NOT IN (Select Top (10) RQSJ From wj1_002 Where 1=1 ORDER BY WJ1_C01 ASC)) ORDER BY WJ1_C01 ASC",
+        Assert.Equal("Select Top (10) * From wj1_002 Where (1=1) AND (RQSJ NOT IN (Select Top (10) RQSJ From wj1_002 Where 1=1 ORDER BY WJ1_C01 ASC)) ORDER BY WJ1_C01 ASC",
                      DatumDea_.GetWj1SqlComm_00(SjkTYpe.mdf, "wj1_002", "*", "1=1", "WJ1_C01_ASC", 11, 20))
-        Assert.Equal("Select Top (5) * From wj1_002c Where 1=1 AND (UniqueKey NOT IN (Select Top (5) UniqueKey From wj1_002c Where 1=1 ORDER BY uniquekey DESC)) ORDER BY uniquekey DESC",
-                     DatumDea_.GetWj1SqlComm_00(SjkTYpe.mdf, "wj1_002c", "*", "1=1", "", 6, 10))
+        Assert.Equal("Select Top (5) * From wj1_002c Where (a=1 OR b=2) AND (UniqueKey NOT IN (Select Top (5) UniqueKey From wj1_002c Where a=1 OR b=2 ORDER BY uniquekey DESC)) ORDER BY uniquekey DESC",
+                     DatumDea_.GetWj1SqlComm_00(SjkTYpe.mdf, "wj1_002c", "*", "a=1 OR b=2", "", 6, 10))
         Assert.Equal("Select rqsj, WJ1_C01 From wj1_002 Where 1=1 ORDER BY rqsj ASC OFFSET 2 ROWS FETCH NEXT 2 ROWS ONLY",
                      DatumDea_.GetWj1SqlComm_00(SjkTYpe.sdf, "wj1_002", "rqsj, WJ1_C01", "1=1", "rqsj_ASC", 3, 4))
     End Sub
