@@ -2,10 +2,15 @@
 Public Class claXmlOper
     Private ReadOnly oXmlDoc As New System.Xml.XmlDocument
     Private ReadOnly cXmlFile As String
+    Private ReadOnly cLoadErr As String = "" '读不出文件时的错误信息
 
     Public Sub New(ByVal cXmlFile As String)
         Me.cXmlFile = cXmlFile
-        oXmlDoc.Load(cXmlFile)
+        Try
+            oXmlDoc.Load(cXmlFile)
+        Catch ex As Exception
+            cLoadErr = ex.Message
+        End Try
     End Sub
 
     'XPath 所选节点的 InnerText；没有时为 ""
@@ -20,8 +25,9 @@ Public Class claXmlOper
         If oNode IsNot Nothing Then oNode.InnerText = cValue
     End Sub
 
-    '存回原文件；成功为 ""，否则为错误信息
+    '存回原文件；成功为 ""，否则为错误信息；读不出文件时不写，返回读时的错误信息
     Public Function UpdateXmlFile() As String
+        If cLoadErr <> "" Then Return cLoadErr
         Try
             oXmlDoc.Save(cXmlFile)
             Return ""

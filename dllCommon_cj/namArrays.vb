@@ -2,10 +2,10 @@
 Public Module namArrays
     Private ReadOnly aLineBreaks() As String = {vbCrLf, vbLf, vbCr}
 
-    '列表的各项：有换行时按行分，否则按逗号分；lKeepEmpty=False 时去掉空项
+    '列表的各项：有换行或 "~,~" 时按行分，否则按逗号分；lKeepEmpty=False 时去掉空项
     Public Function StrToArr(ByVal cText As String, ByVal lKeepEmpty As Boolean) As String()
         If cText = "" Then Return New String() {}
-        Dim aSep() As String = If(cText.IndexOfAny({ChrW(10), ChrW(13)}) >= 0, aLineBreaks, {","})
+        Dim aSep() As String = If(cText.IndexOfAny({ChrW(10), ChrW(13)}) >= 0 OrElse cText.Contains("~,~"), aLineBreaks, {","})
         Return cText.Split(aSep, If(lKeepEmpty, StringSplitOptions.None, StringSplitOptions.RemoveEmptyEntries))
     End Function
 

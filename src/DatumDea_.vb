@@ -242,7 +242,7 @@ Public Class DatumDea_
         cZfc = " From wj1_"
         n1 = selCommandStr.IndexOf(cZfc, StringComparison.CurrentCultureIgnoreCase)
         If n1 < 0 Then Return False
-        If selCommandStr.Substring(n1 + cZfc.Length + 3, 1) <> " " Then Return False
+        If selCommandStr.Length <> n1 + cZfc.Length + 3 AndAlso selCommandStr.Substring(n1 + cZfc.Length + 3, 1) <> " " Then Return False
         Return True
     End Function
 
@@ -261,9 +261,9 @@ Public Class DatumDea_
         Dim n1 As Integer = cUpdaCz.Length + 3
         Dim n2 As Integer = cDeleCz.Length + 3
         Dim bz As Boolean = False
-        If selCommandStr.StartsWith(cUpdaCz, StringComparison.CurrentCultureIgnoreCase) AndAlso selCommandStr(n1) = " " Then
+        If selCommandStr.StartsWith(cUpdaCz, StringComparison.CurrentCultureIgnoreCase) AndAlso (selCommandStr.Length = n1 OrElse selCommandStr(n1) = " ") Then
             bz = True
-        ElseIf selCommandStr.StartsWith(cDeleCz, StringComparison.CurrentCultureIgnoreCase) AndAlso selCommandStr(n2) = " " Then
+        ElseIf selCommandStr.StartsWith(cDeleCz, StringComparison.CurrentCultureIgnoreCase) AndAlso (selCommandStr.Length = n2 OrElse selCommandStr(n2) = " ") Then
             bz = True
         End If
         Return bz
@@ -811,7 +811,7 @@ Public Class DatumDea_
     End Function
 
     Public Shared Sub z_AddWJ1_Cbxm(ByVal oWj1Table As DataTable, ByVal cBxm As String)
-        If oWj1Table Is Nothing AndAlso oWj1Table.Rows.Count <= 0 Then Exit Sub
+        If oWj1Table Is Nothing OrElse oWj1Table.Rows.Count <= 0 Then Exit Sub
 
         If Not oWj1Table.Columns.Contains("WJ1_Cbxm") Then
             Dim oColumn As New DataColumn("WJ1_Cbxm", GetType(String))
@@ -951,20 +951,20 @@ Public Class DatumDea_
             End If
 
             If cSql.IndexOf("Insert Into ", StringComparison.CurrentCultureIgnoreCase) = 0 Then
-                n2 = cSql.IndexOf(") ", StringComparison.CurrentCultureIgnoreCase)
+                n2 = cCommandStr.IndexOf(") ", StringComparison.CurrentCultureIgnoreCase)
                 cInTb = "002')"
-                If n2 > 3 And cSql.Substring(n2 - 3, 3).ToUpper = "BMC" Then
-                    cBmc = cSql.Substring(cSql.Length - cInTb.Length, 3) : Return cBmc
+                If n2 > 3 And cCommandStr.Substring(n2 - 3, 3).ToUpper = "BMC" Then
+                    cBmc = cCommandStr.Substring(cCommandStr.Length - cInTb.Length, 3) : Return cBmc
                 End If
             End If
 
             Dim cWhTb As String = " Where bmc='"
-            n2 = cSql.IndexOf(cWhTb, StringComparison.CurrentCultureIgnoreCase)
+            n2 = cCommandStr.IndexOf(cWhTb, StringComparison.CurrentCultureIgnoreCase)
             If n2 > 0 Then
                 If cSql.IndexOf("Update ", StringComparison.CurrentCultureIgnoreCase) = 0 _
                 OrElse cSql.IndexOf("Delete ", StringComparison.CurrentCultureIgnoreCase) = 0 _
                 OrElse cSql.IndexOf("Select ", StringComparison.CurrentCultureIgnoreCase) = 0 Then
-                    cBmc = cSql.Substring(n2 + cWhTb.Length, 3) : Return cBmc
+                    cBmc = cCommandStr.Substring(n2 + cWhTb.Length, 3) : Return cBmc
                 End If
             End If
         Catch ex As Exception
@@ -1097,7 +1097,7 @@ Public Class DatumDea_
         Dim cSql1 As String = cSqlCommand.Substring(n1 + cZf1.Length)
         Dim n2 As Integer = cSql1.IndexOf("=")
         If n2 < 0 Then Return cSqlCommand
-        Dim cFieldName As String = cSql1.Substring(0, n2)
+        Dim cFieldName As String = cSql1.Substring(0, n2).Trim
         cPar_Zdmc = "@" & cFieldName
 
         Dim cZf3 As String = "= ?"

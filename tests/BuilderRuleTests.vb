@@ -135,6 +135,8 @@ Public Class BuilderRuleTests
         Assert.Equal("Update Wj6 Set ZM=@ZM", DatumDea_.SqlCommVfpToMdf("Update Wj6 Set ZM=?", cPara))
         Assert.Equal("@ZM", cPara)
         Assert.Equal("Select * From Wj6 Where BH=?", DatumDea_.SqlCommVfpToMdf("Select * From Wj6 Where BH=?", cPara))
+        Assert.Equal("Update wj1_002 Set WJ1_C01 =@WJ1_C01", DatumDea_.SqlCommVfpToMdf("Update wj1_002 Set WJ1_C01 = ?", cPara))
+        Assert.Equal("@WJ1_C01", cPara)
     End Sub
 
     <Fact> Public Sub z_GetBmc_ReadsProjectFromCodePathsAndWj1Statements()
@@ -149,6 +151,9 @@ Public Class BuilderRuleTests
                       DatumDea_.z_GetBmc("select rqsj from WJ1_002 Where filenames Like '%\Slwl_fj\Ljwj_009\%'"),
                       DatumDea_.z_GetBmc("Alter Table wj1_002 Add WJ1_C02 nVarChar(10)")})
         Assert.Equal({"", ""}, {DatumDea_.z_GetBmc("Select * From Wj5 Where 1=1"), DatumDea_.z_GetBmc("")})
+        ' 其他表的语句：取引号中的 bmc 值
+        Assert.Equal({"003", "012"}, {DatumDea_.z_GetBmc("Update Wj2 Set flsm='x' Where bmc='003'"),
+                                      DatumDea_.z_GetBmc("Insert Into Wj1b (sx_mc, bmc) Values ('a','012')")})
     End Sub
 
     <Fact> Public Sub ExtractFromSQL_And_z_GetJstjVal_SplitTheirTexts()
@@ -185,8 +190,8 @@ Public Class BuilderRuleTests
                       DatumDea_.z_IsOk2(XmAccessQx.修改, "Update Wj5 Set BXM='x'"), DatumDea_.z_IsOk2(XmAccessQx.完全, "Drop Table Wj5"),
                       DatumDea_.z_IsOk2(XmAccessQx.修改, "Drop Table wj1_002")})
         ' 修改自建：限于本人的只有 wj1_xxx 的 Update/Delete
-        Assert.Equal({True, True, False, False, False},
-                     {DatumDea_.z_IsWj1Change(XmAccessQx.修改自建, cUpd), DatumDea_.z_IsWj1Change(XmAccessQx.修改自建, cDel),
+        Assert.Equal({True, True, True, False, False, False},
+                     {DatumDea_.z_IsWj1Change(XmAccessQx.修改自建, cUpd), DatumDea_.z_IsWj1Change(XmAccessQx.修改自建, cDel), DatumDea_.z_IsWj1Change(XmAccessQx.修改自建, "Delete From wj1_002"),
                       DatumDea_.z_IsWj1Change(XmAccessQx.修改自建, "Update wj1_002c Set wbnr_1c=''"), DatumDea_.z_IsWj1Change(XmAccessQx.修改自建, cIns),
                       DatumDea_.z_IsWj1Change(XmAccessQx.修改, cUpd)})
     End Sub
@@ -204,6 +209,15 @@ Public Class BuilderRuleTests
         Assert.Equal({"Wj5", "wj1_002", "Wj6", "", ""},
                      {DatumDea_.z_GetTbName("Select * From Wj5 Where 1=1"), DatumDea_.z_GetTbName("select rqsj from  wj1_002 Where rqsj='k'"),
                       DatumDea_.z_GetTbName("Select * From Wj6"), DatumDea_.z_GetTbName("Update Wj5 Set BXM='x' "), DatumDea_.z_GetTbName(Nothing)})
+    End Sub
+
+    ' 没有表时不动；否则各行的 WJ1_Cbxm 为项目名
+    <Fact> Public Sub z_AddWJ1_Cbxm_FillsProjectNameAndSkipsMissingTable()
+        DatumDea_.z_AddWJ1_Cbxm(Nothing, "p")
+        Dim oTable As DataTable = Tb("rqsj:S")
+        oTable.Rows.Add("k1")
+        DatumDea_.z_AddWJ1_Cbxm(oTable, "p")
+        Assert.Equal("p", oTable.Rows(0)("WJ1_Cbxm"))
     End Sub
 
     <Fact> Public Sub GetWj2_flfw_RemovesFoldersInRangeWithTheirSubfolders()
@@ -281,6 +295,7 @@ Public Class BuilderRuleTests
         ' 同值不再写；没有这些列时为 ""
         Assert.StartsWith("WJ1_T02='", modSxAutoValue.UpdaSqlCommand(oRow, "O'Neil"))
         Assert.Equal("", modSxAutoValue.UpdaSqlCommand(Tb("WJ1_C01:S").Rows.Add("x"), "u"))
+        Assert.Equal(1200, modSxAutoValue.GetLjwjSize("a.doc~,~1200~,~t1"))
         Assert.Equal({0, 0, 1, 1, 2, 2, 1024},
                      Array.ConvertAll(New Long() {0, -5, 400, 1499, 1500, 2500, 1024000}, Function(n) modSxAutoValue.z_ByteToKB(n)))
     End Sub

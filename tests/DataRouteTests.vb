@@ -43,6 +43,9 @@ Public Class DataRouteTests
         Dim cSql As String = "Select * From wj1_002 Where rqsj='k1'"
         Assert.Equal("main", b.oBusin.DatumDealAcce(LocalBase.cAdmin, b.cBase, cSql, "main").TableName)
         Assert.Equal("one", b.oBusin.DatumDealAcce_ds(LocalBase.cAdmin, b.cBase, cSql, "main").Tables("main").Rows(0)("WJ1_C01"))
+        ' 语句在项目代号处结束时，也读全表
+        Assert.Equal(1, b.oBusin.DatumDealAcce(LocalBase.cAdmin, b.cBase, "Select * From wj1_002", "main").Rows.Count)
+        Assert.Equal(1, CInt(b.Scalar("Select Count(*) From wj1_002")))
         Dim oDs As DataSet = b.oBusin.GetDataSet(LocalBase.cAdmin, b.cBase, {cSql, "Select * From Wj5 Where 1=1"}, 0)
         Assert.Equal({"wj1_002", "Wj5"}, {oDs.Tables(0).TableName, oDs.Tables(1).TableName})
         Dim oXm As DataSet = b.oBusin.GetXmDataSet(LocalBase.cAdmin, b.cBase, DatumDea_.z_GetNoInBmc_all(), 0)
@@ -86,6 +89,12 @@ Public Class DataRouteTests
         Assert.Equal(CInt(XmAccessQx.只读), b.oBusin.DatumDealOper(cUser, b.cBase, "002", DatumOperDetail.GetXmQx))
         Assert.Equal(CInt(XmAccessQx.修改), b.oBusin.DatumDealOper(cUser, b.cBase, "Update wj1_003 Set wjdj=1 Where 1=1", DatumOperDetail.GetXmQx))
         Assert.Null(b.AddRecord("u", "kU", "u"))
+        ' 同库复制：目标按目标路径的项目权限（003 修改，002 只读）
+        Dim cFj As String = b.cDir & "\Slwl_fj\Ljwj_"
+        IO.Directory.CreateDirectory(cFj & "003")
+        IO.Directory.CreateDirectory(cFj & "002")
+        IO.File.WriteAllText(cFj & "003\a.txt", "a")
+        Assert.Null(b.oBusin.DatumDealOper(cUser, b.cBase, cFj & "003\a.txt~,~" & cFj & "002\a.txt", DatumOperDetail.CopyFile))
     End Sub
 
     <Fact> Public Sub ChangeXxkMm_ChangesOnlyTheCallersPassword()

@@ -217,6 +217,11 @@ Public Class FileZipControlTests
             Assert.True(claPubunit.SavePubunit())
             claPubunit.InitPropValue()
             Assert.Equal("宋体", claPubunit.cjFontType)
+
+            ' 文件坏了：不写、不报错，返回 False
+            File.WriteAllText(P("Pubunit.xml"), "<BootNode>")
+            Assert.False(claPubunit.SavePubunit())
+            Assert.Equal("<BootNode>", File.ReadAllText(P("Pubunit.xml")))
         Finally
             namEnvironment.shaDataConllPath = ""
             claPubunit.cjFontSize = 11 : claPubunit.cjFontType = "宋体"

@@ -259,14 +259,15 @@ Public Class DatumDeal0(Of TConn As {DbConnection, New}, TAdapter As {DbDataAdap
                 Case DatumOperDetail.XxkIsFull
                     Return CInt(z_XxkIsFull(oConn, cConnPara_jh))
                 Case DatumOperDetail.DeleteFile To DatumOperDetail.CreateDir
-                    ' 权限按源路径所在的项目附件文件夹(…\Slwl_fj\Ljwj_<bmc>…)
+                    ' 权限按源路径所在的项目附件文件夹(…\Slwl_fj\Ljwj_<bmc>…)，复制、移动的目标按目标路径
                     Dim cSourceF As String = GetFgfLeft(selCommandStr, cFgf)
                     Dim enXmQx As XmAccessQx = z_XmQx(oConn, cXxkMm, cSourceF)
                     Select Case nDetail
                         Case DatumOperDetail.DeleteFile, DatumOperDetail.DeleteFolder, DatumOperDetail.RenameFile, DatumOperDetail.RenameFolder
                             Return DatumDea_.z_FjOperat1(enXmQx, selCommandStr, nDetail)
                         Case DatumOperDetail.CopyFile, DatumOperDetail.CopyFolder, DatumOperDetail.MoveFile, DatumOperDetail.MoveFolder
-                            Return DatumDea_.z_FjOperat2(enXmQx, enXmQx, cSourceF, GetFgfRight(selCommandStr, cFgf), nDetail)
+                            Dim cTargetF As String = GetFgfRight(selCommandStr, cFgf)
+                            Return DatumDea_.z_FjOperat2(enXmQx, z_XmQx(oConn, cXxkMm, cTargetF), cSourceF, cTargetF, nDetail)
                         Case DatumOperDetail.CreateFile, DatumOperDetail.CreateDir
                             If enXmQx < XmAccessQx.新建 Then Return Nothing
                             Return modFileSystem.FileSysOperation(cSourceF, "", nDetail, True)
