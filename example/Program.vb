@@ -3,6 +3,7 @@
 Module Program
     Sub Main(ByVal args() As String)
         Call New claZchm().z_GetZchm(False, InsideVersion.通用信息管理系统) '未注册
+        IO.Directory.CreateDirectory(args(0))
         Dim cBase As String = IO.Path.Combine(IO.Path.GetFullPath(args(0)), "example.sdf")
         If IO.File.Exists(cBase) Then IO.File.Delete(cBase)
         Dim oBusin As New DatumBusin.DatumBusin(If(args.Length > 1, args(1), ""))
