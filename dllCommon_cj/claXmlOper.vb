@@ -13,8 +13,9 @@ Public Class claXmlOper
         End Try
     End Sub
 
-    'XPath 所选节点的 InnerText；没有时为 ""
+    'XPath 所选节点的 InnerText；没有时为 ""；读不出文件时抛出读时的错误
     Public Function GetNodeVal(ByVal cXPath As String) As String
+        If cLoadErr <> "" Then Throw New System.Xml.XmlException(cLoadErr)
         Dim oNode As System.Xml.XmlNode = oXmlDoc.SelectSingleNode(cXPath)
         Return If(oNode Is Nothing, "", oNode.InnerText)
     End Function

@@ -220,6 +220,9 @@ Public Class FileZipControlTests
 
             ' 文件坏了：不写、不报错，返回 False
             File.WriteAllText(P("Pubunit.xml"), "<BootNode>")
+            claPubunit.InitPropValue()
+            Assert.Equal(14.5F, claPubunit.cjFontSize)
+            Assert.Equal("宋体", claPubunit.cjFontType)
             Assert.False(claPubunit.SavePubunit())
             Assert.Equal("<BootNode>", File.ReadAllText(P("Pubunit.xml")))
         Finally
