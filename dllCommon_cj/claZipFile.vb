@@ -47,7 +47,11 @@ Public Class claZipFile
         End Try
     End Sub
 
+    '关包；写包失败后再关不再写
+    Private lClosed As Boolean
     Public Sub Close()
+        If lClosed Then Exit Sub
+        lClosed = True
         oZip.Dispose()
     End Sub
 End Class

@@ -93,14 +93,14 @@ Public Class DatumDea_
         '第一步：有访问基础数据的查询时
         If nXmQx <> Enums.XmAccessQx.完全 AndAlso n1 >= 0 Then
             '不是完全权限或隐含权限时，只能查询自己的记录
-            If selCommandStr.Length = n1 + cFromCz.Length OrElse selCommandStr.Substring(n1 + cFromCz.Length, 1) = " " Then
+            If selCommandStr.Length = n1 + cFromCz.Length OrElse Not (Char.IsLetterOrDigit(selCommandStr, n1 + cFromCz.Length) OrElse selCommandStr(n1 + cFromCz.Length) = "_"c) Then
                 '格式 " From YhCode Where Yhname='...' and AccessMm='...' and IsForbid_i=0"，否则应排除
                 Dim cYhName, cAccessMm As String
                 cYhName = ""
                 cAccessMm = ""
                 z_SplitXxkMm(cXxkMm, cYhName, cAccessMm)
                 Dim cAccessSelf As String = " Where Yhname='" & cYhName & "' and AccessMm='" & cAccessMm & "' and IsForbid_i=0"
-                If selCommandStr.IndexOf(cAccessSelf, StringComparison.CurrentCultureIgnoreCase) < 0 Then
+                If Not selCommandStr.Substring(n1 + cFromCz.Length).Equals(cAccessSelf, StringComparison.CurrentCultureIgnoreCase) Then
                     Return False
                 End If
             End If

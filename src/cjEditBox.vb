@@ -84,7 +84,7 @@ Public Class cjEditBox
                 Case 4
                     Paste()
                 Case 5
-                    Cut()
+                    SelectedText = ""
                 Case 7
                     SelectAll()
             End Select

@@ -37,12 +37,13 @@ Public Class modPkzip
             Return -1
         End Try
         Dim nPathLen As Integer
-        nPathLen = strPath.Length
+        nPathLen = strPath.TrimEnd("\"c, "/"c).Length
         ReDim strFileRela(strFileAll.Length - 1)
         Dim i As Integer
         For i = 0 To strFileAll.Length - 1
             ' This cuts off the folder and its separator so entries keep their subfolder paths.
-            ' For example, folder C:\a (4 chars) and C:\a\b\x.jpg give b\x.jpg.
+            ' For example, folder C:\a (4 chars) and C:\a\b\x.jpg give b\x.jpg. A root folder such as C:\
+            ' already ends with its separator, which is not counted.
             strFileRela(i) = strFileAll(i).Substring(nPathLen + 1)
         Next
         Return Compress(cZipFile, strFileAll, strFileRela, cErrMess)
@@ -81,7 +82,7 @@ Public Class modPkzip
         End If
         zipFile = Nothing
         ' nResult is the loop index, so the handler can name the file that failed. At -1 no file
-        ' was reached yet.
+        ' was reached yet; past the last file the loop had finished.
         nResult = -1
 
         Try
@@ -111,7 +112,7 @@ Public Class modPkzip
             zipFile.Close()
             zipFile = Nothing
         Catch ex As Exception
-            If nResult >= 0 Then
+            If nResult >= 0 AndAlso nResult < arrFiles.Length Then
                 cErrMess = cErrMess & arrFiles(nResult) & vbNewLine & _
                            Space(3) & ex.Message & vbNewLine
             Else

@@ -178,11 +178,11 @@ Public Class BuilderRuleTests
     <Fact> Public Sub RightsRules_ReadUsersOnlySelfAndWriteByGroup()
         Dim cMm As String = "u~,~p~,~ReadOnly"
         Dim cSelf As String = "Select * From YhCode Where Yhname='u' and AccessMm='p' and IsForbid_i=0"
-        Assert.Equal({True, False, False, True, True, False, True},
+        Assert.Equal({True, False, False, True, True, False, True, False},
                      {DatumDea_.z_AccessOk2(cMm, XmAccessQx.只读, cSelf), DatumDea_.z_AccessOk2(cMm, XmAccessQx.修改, "Select * From YhCode"),
                       DatumDea_.z_AccessOk2(cMm, XmAccessQx.修改, "Select * From YhCode Where 1=1"), DatumDea_.z_AccessOk2(cMm, XmAccessQx.只读, "Select * From Wj5 Where 1=1"),
                       DatumDea_.z_AccessOk2(cMm, XmAccessQx.完全, "Select * From YhCode"), DatumDea_.z_AccessOk2(cMm, XmAccessQx.无, "Select * From Wj5 Where 1=1"),
-                      DatumDea_.z_AccessOk2(cMm, XmAccessQx.只读, "Select * From YhCodeX Where 1=1")})
+                      DatumDea_.z_AccessOk2(cMm, XmAccessQx.只读, "Select * From YhCodeX Where 1=1"), DatumDea_.z_AccessOk2(cMm, XmAccessQx.只读, "Select * From YhCode" & vbTab & "Where 1=1")})
         Dim cIns As String = "Insert Into wj1_002 (rqsj) Values ('k')", cUpd As String = "Update wj1_002 Set wjdj=1", cDel As String = "Delete From wj1_002 Where 1=1"
         Assert.Equal({False, True, False, True, True, True, False, True, False},
                      {DatumDea_.z_IsOk2(XmAccessQx.只读, cIns), DatumDea_.z_IsOk2(XmAccessQx.新建, cIns), DatumDea_.z_IsOk2(XmAccessQx.新建, cUpd),

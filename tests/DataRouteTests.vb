@@ -62,6 +62,7 @@ Public Class DataRouteTests
         Assert.NotNull(b.oBusin.DatumDealAcce(LocalBase.User("ReadOnly"), b.cBase, "Select * From wj1_002 Where 1=1", ""))
         Assert.Null(b.oBusin.DatumDealAcce(LocalBase.User("ReadOnly"), b.cBase, "Select * From YhCode Where 1=1", ""))
         Assert.Equal(1, b.oBusin.DatumDealAcce(LocalBase.User("ReadOnly"), b.cBase, "Select * From YhCode Where Yhname='ReadOnly' and AccessMm='pw' and IsForbid_i=0", "").Rows.Count)
+        Assert.Null(b.oBusin.DatumDealAcce(LocalBase.User("ReadOnly"), b.cBase, "Select * From YhCode Where Yhname='ReadOnly' and AccessMm='pw' and IsForbid_i=0 OR 1=1", ""))
         ' 新建：只能插入
         Assert.Equal(1, b.AddRecord("CanCreate", "kC", "c"))
         Assert.Null(b.oBusin.DatumDealOper(LocalBase.User("CanCreate"), b.cBase, cUpd, DatumOperDetail.ExecuteNonQuery))

@@ -148,6 +148,16 @@ Public Class FileZipControlTests
         Assert.Equal(1, modPkzip.Compress("bare.zip", P("src/*.bin"), SearchOption.TopDirectoryOnly, cErr))
         Assert.True(Has("src/bare.zip"))
         Assert.Equal("", cErr)
+        ' 根文件夹的路径已带分隔符，包内名称仍完整
+        Dim cRootFile As String = "/fzc_" & Guid.NewGuid.ToString("N") & ".txt"
+        File.WriteAllText(cRootFile, "root")
+        Try
+            Assert.Equal(1, modPkzip.Compress(cDir & "/zip\root.zip", cRootFile, SearchOption.TopDirectoryOnly, cErr))
+        Finally
+            File.Delete(cRootFile)
+        End Try
+        Assert.Equal(0, modPkzip.DeCompress(P("zip/root.zip"), P("out"), 0))
+        Assert.Equal("root", File.ReadAllText(P("out") & cRootFile))
     End Sub
 
     <Fact> Public Sub Compress_NothingToPackIsZeroAndErrorsAreMinusOne()
@@ -158,6 +168,8 @@ Public Class FileZipControlTests
         Assert.False(Has("p.zip"))
         Assert.Equal(-1, modPkzip.Compress("", P("src/*.txt"), SearchOption.AllDirectories, cErr))
         Assert.Equal("earlier" & vbNewLine & "压缩包文件名不能为空值或Nothing 。" & vbNewLine, cErr)
+        ' 关包时写不下（磁盘满）
+        Assert.Equal(-1, modPkzip.Compress("/dev\full", P("src/*.txt"), SearchOption.AllDirectories, cErr))
         Assert.Equal(-1, modPkzip.DeCompress(P("missing.zip"), P("out"), 0))
         Assert.False(Has("out"))
     End Sub
