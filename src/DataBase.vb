@@ -8,7 +8,6 @@ Public Class DataBase
         Dim cFieldsList As String = ""
         Dim cFieldName As String
 
-        Dim cDBName As String = ""
         Dim oTable As DataTable
         Dim nColCount As Integer
 
@@ -58,7 +57,6 @@ Public Class DataBase
 
     Shared Sub RowDataCopy(ByVal oRow As DataRow, ByVal oModRow As DataRow, ByVal cFieldNames As String)
         Dim cFieldName As String = ""
-        Dim cDBName As String = ""
         Dim oTable As DataTable
         Dim nColCount As Integer
         Dim i As Integer
@@ -85,9 +83,7 @@ Public Class DataBase
     End Sub
 
     Shared Function NewRowView(ByVal oRowV As DataRowView) As DataRowView
-        Dim oRowView As DataRowView
-        oRowView = NewRowView(oRowV.Row)
-        Return oRowView
+        Return NewRowView(oRowV.Row)
     End Function
 
     Shared Function NewRowView(ByVal oRow As DataRow) As DataRowView
@@ -149,7 +145,6 @@ Public Class DataBase
 
     Shared Function UpdateFdValExpe(ByVal oRow As DataRow, ByVal cOutFdNames As String) As String
         Dim cAllFdValExpe As String = ""
-        Dim cFieldValueStr As String
         Dim cFieldName As String
         Dim oTable As DataTable
         Dim nColCount As Integer
@@ -221,7 +216,6 @@ Public Class DataBase
     Shared Function InsertFdNames(ByVal oTable As DataTable, ByVal cOutFdNames As String) As String
         Dim cFieldsList As String = ""
         Dim cFieldName As String
-        Dim oTable2 As DataTable
         Dim nColCount As Integer
         Dim i As Integer
 
@@ -503,12 +497,11 @@ Public Class DataBase
 
     Shared Function Wj1Title(ByVal oWj1Row As DataRow) As String
         Dim sRowTitle As String = ""
-        Dim cWj1Value As String
         Dim cFieldName As String
 
         Dim nColCount As Integer
         Dim oWj1Table As DataTable
-        Dim i As Integer, nFdCount As Integer = 0
+        Dim i As Integer
 
         oWj1Table = oWj1Row.Table
         nColCount = 0

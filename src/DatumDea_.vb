@@ -968,7 +968,6 @@ Public Class DatumDea_
                 End If
             End If
         Catch ex As Exception
-            Dim cc As String = ex.Message
         End Try
         Return ""
     End Function
@@ -1047,19 +1046,16 @@ Public Class DatumDea_
 
 #Region "从用户名和密码，查询组代号"
     Public Shared Function GetGroupId_CommStr(ByVal cYhName1 As String, ByVal cAccessMm1 As String) As String
-        Dim cSelCommand_GroupId_1 As String = "Select a.GroupId From YhCode a " _
+        Return "Select a.GroupId From YhCode a " _
             & "Inner Join YhzCode b On a.GroupId=b.GroupId " _
             & " Where a.Yhname='" & If(cYhName1, "").Replace("'", "''") _
             & "' and a.AccessMm='" & If(cAccessMm1, "").Replace("'", "''") & "' and a.IsForbid_i=0"
-        Return cSelCommand_GroupId_1
     End Function
 #End Region
 
 #Region "表头Select命令片段"
     Public Shared Function GetTopSqlComm(ByVal nSjkType As Enums.SjkTYpe, ByVal nTopVal As Integer) As String
-        Dim cYk As String = "("
-        Dim cYh As String = ")"
-        Return "Top " & cYk & nTopVal.ToString & cYh
+        Return "Top (" & nTopVal.ToString & ")"
     End Function
 #End Region
 

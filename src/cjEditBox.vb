@@ -61,17 +61,15 @@ Public Class cjEditBox
     ''' after the menu has gone.
     ''' </summary>
     Private Sub zo_CMStrip_Closing(ByVal sender As Object, ByVal e As System.Windows.Forms.ToolStripDropDownClosingEventArgs) Handles zo_CMStrip.Closing
-        Dim MITem As Object = Nothing
-        For Each MITem In zo_CMStrip.Items
-            If MITem.Selected Then
-                zn_SelIndex = zo_CMStrip.Items.IndexOf(CType(MITem, ToolStripItem))
+        For Each oItem As ToolStripItem In zo_CMStrip.Items
+            If oItem.Selected Then
+                zn_SelIndex = zo_CMStrip.Items.IndexOf(oItem)
             End If
         Next
     End Sub
     '-----菜单项执行操作-----
     Private Sub zo_CMStrip_Closed(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ToolStripDropDownClosedEventArgs) Handles zo_CMStrip.Closed
         If zn_SelIndex >= 0 Then
-            Dim MI As Object = Nothing
             Select Case zn_SelIndex
                 Case 0
                     Undo()

@@ -150,8 +150,7 @@ Public Class modFileSystem
 
             ' Adding 1 turns the file operation into its folder counterpart. In DatumOperDetail
             ' each folder member must therefore stay directly after its file member.
-            Dim nDetail2 As Integer = nDetail + 1
-            cWjjer = FileSysOperation(cWjj, cTargetWjj, CType(nDetail2, DatumOperDetail), lFlag)
+            cWjjer = FileSysOperation(cWjj, cTargetWjj, nDetail + 1, lFlag)
             If nDetail <> DatumOperDetail.DeleteFile Then
                 If cWjjer.Length = 0 Then
                     Dim cWjjNameOld As String = System.IO.Path.GetFileName(cWjj)
@@ -369,12 +368,11 @@ Public Class modFileSystem
             Dim cFjName_Pre As String = z_GetPrevName(cFjName)
             cFjFile_Targe = cFjFilePath & "\_TempFjPreview\" & cFjName_Pre
         Else
-            cFjFile_Targe = Nothing
             Return ""
         End If
 
         ' As a file operation this also carries the preview's own child folder along.
-        Dim cErr As String = FileSysOperation(cFjFile_Pre, cFjFile_Targe, nDetail, lFlag)
+        FileSysOperation(cFjFile_Pre, cFjFile_Targe, nDetail, lFlag)
         Return ""
     End Function
 

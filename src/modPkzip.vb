@@ -95,7 +95,7 @@ Public Class modPkzip
             If System.IO.File.Exists(cZipFile) = True Then
                 FileMode = IO.FileMode.Truncate
             End If
-            Dim comLevel As Byte = CByte(6)
+            Dim comLevel As Byte = 6
             zipFile = New claZipFile(cZipFile, comLevel, FileMode)
             For nResult = 0 To arrFiles.Length - 1
                 If System.IO.File.Exists(arrFiles(nResult)) = True Then
@@ -119,7 +119,7 @@ Public Class modPkzip
                 cErrMess = cErrMess & ex.Message & vbNewLine
             End If
             nRET = -1
-            If zipFile Is Nothing = False Then
+            If zipFile IsNot Nothing Then
                 zipFile.Close()
                 zipFile = Nothing
             End If
@@ -144,7 +144,7 @@ Public Class modPkzip
             zipFile = Nothing
         Catch ex As Exception
             nRET = -1
-            If zipFile Is Nothing = False Then
+            If zipFile IsNot Nothing Then
                 zipFile.Close()
                 zipFile = Nothing
             End If

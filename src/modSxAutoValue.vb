@@ -150,12 +150,11 @@ Public Class modSxAutoValue
             Dim cXgSxZd As String = AutoValSxZd(enuAutoValueSx.yhmc, Nothing)
             If oWj1Row.Table.Columns.Contains(cXgSxZd) Then
                 If oWj1Row(cXgSxZd) IsNot DBNull.Value Then
-                    Dim cVal As String = cYhname
                     ' Writes only when the value differs from the trimmed stored one. Single
                     ' quotes are doubled for the SQL literal.
-                    If oWj1Row(cXgSxZd).Trim <> cVal Then
-                        cRtn &= cXgSxZd & "='" & cVal.Replace("'", "''") & "', "
-                        oWj1Row(cXgSxZd) = cVal
+                    If oWj1Row(cXgSxZd).Trim <> cYhname Then
+                        cRtn &= cXgSxZd & "='" & cYhname.Replace("'", "''") & "', "
+                        oWj1Row(cXgSxZd) = cYhname
                     End If
                 End If
             End If

@@ -4,8 +4,7 @@ Imports dllCommon_cj
 
 Public Class modUniqueId
     Public Shared Function UniqueStr() As String
-        Dim lValue As Long = namEnvironment.UniqueLong
-        Return UniqueStr2(lValue)
+        Return UniqueStr2(namEnvironment.UniqueLong)
     End Function
     ''' <summary>
     ''' The prefix is the last 6 characters of the registration number, or a random number below
