@@ -449,7 +449,7 @@ Public Class DatumDea_
                 cTh_sql = "1=2"
             End If
         Else '数据字典字段名(单个)
-            Dim abc As String() = DataBase.JsgxArr2()
+            Dim aJsgx As String() = DataBase.JsgxArr2()
             If cJszd1.ToUpper = "RQSJ_P" Then
                 cTh_sql = cJszd1 & "='" & cJsnr1 & "'"
             ElseIf cJszd1.StartsWith("WJ1_C", StringComparison.CurrentCultureIgnoreCase) _
@@ -479,14 +479,14 @@ Public Class DatumDea_
                 Dim nWjdj1 As Integer
                 Dim nWjdj2 As Integer
                 If cJszd1.ToUpper = "WJDJ" Then
-                    Dim Arr1 As String() = [Enum].GetNames(GetType(Enums.Wjdj))
-                    nWjdj1 = Array.IndexOf(Arr1, cJsnr1) '字典查询值
-                    nWjdj2 = Array.IndexOf(Arr1, cJsnr2)
+                    Dim aWjdj As String() = [Enum].GetNames(GetType(Enums.Wjdj))
+                    nWjdj1 = Array.IndexOf(aWjdj, cJsnr1) '字典查询值
+                    nWjdj2 = Array.IndexOf(aWjdj, cJsnr2)
                 Else
                     nWjdj1 = Val(cJsnr1)
                     nWjdj2 = Val(cJsnr2)
                 End If
-                If nJsgx1 = abc.Length - 1 Then 'Between
+                If nJsgx1 = aJsgx.Length - 1 Then 'Between
                     Dim cWjdj1 As String
                     Dim cWjdj2 As String
                     If nWjdj1 <= nWjdj2 Then
@@ -498,38 +498,38 @@ Public Class DatumDea_
                     End If
                     cTh_sql = cJszd1 & " Between " & cWjdj1 & " and " & cWjdj2
                 Else
-                    cTh_sql = cJszd1 & abc(nJsgx1) & nWjdj1.ToString
+                    cTh_sql = cJszd1 & aJsgx(nJsgx1) & nWjdj1.ToString
                 End If
             ElseIf cJszd1.StartsWith("WJ1_T", StringComparison.CurrentCultureIgnoreCase) _
             OrElse cJszd1.ToUpper = "WJ1MTIME" Then '时间查询
                 Dim n1 As Integer = cJsnr1.IndexOf(" ")
-                Dim bz1 As Boolean
+                Dim lDateOnly As Boolean
                 If n1 > 0 AndAlso cJsnr1.Substring(n1).Trim <> "" Then
-                    bz1 = False
+                    lDateOnly = False
                 Else
-                    bz1 = True
+                    lDateOnly = True
                 End If
                 Dim cSjz1 As String = cJsnr1
-                If nJsgx1 = abc.Length - 1 Then 'Between
+                If nJsgx1 = aJsgx.Length - 1 Then 'Between
                     Dim cSjz2 As String = cJsnr2
-                    Dim tt1, tt2 As String
+                    Dim cSjzFrom, cSjzTo As String
                     If CDate(cSjz1) <= CDate(cSjz2) Then
-                        tt1 = cSjz1
-                        tt2 = cSjz2
+                        cSjzFrom = cSjz1
+                        cSjzTo = cSjz2
                     Else
-                        tt1 = cSjz2
-                        tt2 = cSjz1
+                        cSjzFrom = cSjz2
+                        cSjzTo = cSjz1
                     End If
-                    If bz1 Then
-                        cTh_sql = "CAST(CONVERT(nvarchar(10), " & cJszd1 & ", 102) AS DateTime) Between '" & tt1 & "' and '" & tt2 & "'"
+                    If lDateOnly Then
+                        cTh_sql = "CAST(CONVERT(nvarchar(10), " & cJszd1 & ", 102) AS DateTime) Between '" & cSjzFrom & "' and '" & cSjzTo & "'"
                     Else
-                        cTh_sql = cJszd1 & " Between '" & tt1 & "' and '" & tt2 & "'"
+                        cTh_sql = cJszd1 & " Between '" & cSjzFrom & "' and '" & cSjzTo & "'"
                     End If
                 Else '查询一个日期
-                    If bz1 Then
-                        cTh_sql = "CAST(CONVERT(nvarchar(10), " & cJszd1 & ", 102) AS DateTime)" & abc(nJsgx1) & "'" & cSjz1 & "'"
+                    If lDateOnly Then
+                        cTh_sql = "CAST(CONVERT(nvarchar(10), " & cJszd1 & ", 102) AS DateTime)" & aJsgx(nJsgx1) & "'" & cSjz1 & "'"
                     Else
-                        cTh_sql = cJszd1 & abc(nJsgx1) & "'" & cSjz1 & "'"
+                        cTh_sql = cJszd1 & aJsgx(nJsgx1) & "'" & cSjz1 & "'"
                     End If
                 End If
             End If
@@ -566,8 +566,8 @@ Public Class DatumDea_
             cResult = cWjfl & "<>'zzzzzz'"
             If Not aFlfw Is Nothing AndAlso aFlfw.Length > 0 Then
                 For i = 0 To aFlfw.Length - 1
-                    Dim bbb As String = "," & aFlfw(i)
-                    cResult = cResult & " AND ','+" & cWjfl & " Not Like '%" & z_ChecLikeStri(bbb, "$"c) & "%' Escape '$'"
+                    Dim cWjfl_like As String = "," & aFlfw(i)
+                    cResult = cResult & " AND ','+" & cWjfl & " Not Like '%" & z_ChecLikeStri(cWjfl_like, "$"c) & "%' Escape '$'"
                 Next
             End If
         Else
@@ -909,13 +909,13 @@ Public Class DatumDea_
 
         Dim cSql As String = ExtractFromSQL(cCommandStr, 2)
         Try
-            Dim aaa1 As String = cSql.Replace("/", "\")
-            Dim afj1 As String = GetLastFgfRight(aaa1, "\Slwl_fj\Ljwj_")
-            If afj1.Length > 0 Then
-                If afj1.IndexOf("\") > 0 Then
-                    cBmc = GetFgfLeft(afj1, "\")
+            Dim cSqlPath As String = cSql.Replace("/", "\")
+            Dim cFjRight As String = GetLastFgfRight(cSqlPath, "\Slwl_fj\Ljwj_")
+            If cFjRight.Length > 0 Then
+                If cFjRight.IndexOf("\") > 0 Then
+                    cBmc = GetFgfLeft(cFjRight, "\")
                 Else
-                    cBmc = afj1
+                    cBmc = cFjRight
                 End If
                 Return cBmc
             End If
@@ -1120,8 +1120,8 @@ Public Class DatumDea_
         Dim aFlfw() As String = StrToArr(cFlfw_m, False)
         If Not aFlfw Is Nothing AndAlso aFlfw.Length > 0 Then
             For i = 0 To aFlfw.Length - 1
-                Dim bbb As String = "," & aFlfw(i)
-                Dim cFilter As String = "','+wjfl Like '%" & bbb & "%'"
+                Dim cWjfl_like As String = "," & aFlfw(i)
+                Dim cFilter As String = "','+wjfl Like '%" & cWjfl_like & "%'"
                 Dim aRow() As DataRow = oWj2Table.Select(cFilter)
                 If Not aRow Is Nothing AndAlso aRow.Length > 0 Then
                     For j = 0 To aRow.Length - 1
@@ -1217,8 +1217,8 @@ Public Class DatumDea_
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Shared Function TbExist_n(ByVal oXxkTables1 As DataTable, ByVal cTbName1 As String) As Boolean
-        Dim aaa() As DataRow = oXxkTables1.Select("Table_Name = '" & cTbName1 & "'")
-        If Not aaa Is Nothing AndAlso aaa.Length > 0 Then Return True
+        Dim aRow() As DataRow = oXxkTables1.Select("Table_Name = '" & cTbName1 & "'")
+        If Not aRow Is Nothing AndAlso aRow.Length > 0 Then Return True
         Return False
     End Function
 
@@ -1238,7 +1238,7 @@ Public Class DatumDea_
 
         If cFjOper_jh Is Nothing OrElse cFjOper_jh = "" Then Return ""
 
-        Dim cPara_Set2A As String = Nothing
+        Dim cResult As String = Nothing
 
         If nDetail >= 21 AndAlso nDetail <= 22 _
             OrElse nDetail >= 27 AndAlso nDetail <= 28 Then  '删除展现资料，包括文件夹
@@ -1267,12 +1267,12 @@ Public Class DatumDea_
             End If
 
             If bQxOk = True Then
-                cPara_Set2A = FileSysOperation(cSouPath1, cTarPath2, nDetail, True)
+                cResult = FileSysOperation(cSouPath1, cTarPath2, nDetail, True)
             Else
                 cFjOper_jh = ""
             End If
         End If
-        Return cPara_Set2A
+        Return cResult
     End Function
 
     Public Shared Function z_FjOperat2(ByVal enXmQx1 As Enums.XmAccessQx, _
@@ -1280,7 +1280,7 @@ Public Class DatumDea_
                                         ByVal cSourceF As String, _
                                         ByVal cTargetF As String, _
                                         ByVal nDetail As Enums.DatumOperDetail) As String
-        Dim cPara_Set2A As String = Nothing
+        Dim cResult As String = Nothing
         If nDetail < 23 OrElse nDetail > 26 Then Return Nothing
         If enXmQx2 >= Enums.XmAccessQx.修改自建 Then
             Dim bQxOk As Boolean = False
@@ -1297,9 +1297,9 @@ Public Class DatumDea_
                 bQxOk = True
             End If
             If bQxOk = True Then
-                cPara_Set2A = FileSysOperation(cSourceF, cTargetF, nDetail, True)
+                cResult = FileSysOperation(cSourceF, cTargetF, nDetail, True)
             End If
         End If
-        Return cPara_Set2A
+        Return cResult
     End Function
 End Class

@@ -10,7 +10,7 @@ Public Class cjTreeMult
     ''' <summary>
     ''' Text of the row with an empty code. z_GetCheckedWjfl returns it when nothing is checked.
     ''' </summary>
-    Private zc_BootName As String = ""
+    Private zc_RootName As String = ""
     ''' <summary>
     ''' Text and code of the last selected node. Returned as is when CheckBoxes is off.
     ''' </summary>
@@ -56,10 +56,10 @@ Public Class cjTreeMult
             cFlsm = oRowv("flsm").Trim : cWjfl = oRowv("wjfl").Trim
             cNodName = "FL" & cWjfl : cNodNameSeal = "," & cWjfl & ","
 
-            ' The row with an empty code is the root and sets zc_BootName. "zzzzzz" gets a
+            ' The row with an empty code is the root and sets zc_RootName. "zzzzzz" gets a
             ' top-level node only when nFlag1 is 1.
             If cWjfl.Length = 0 OrElse cWjfl = "zzzzzz" Then
-                If cWjfl.Length = 0 Then Me.zc_BootName = cFlsm
+                If cWjfl.Length = 0 Then Me.zc_RootName = cFlsm
 
                 If nFlag1 = 1 AndAlso cWjfl = "zzzzzz" Then
                 ElseIf nFlag1 <> 4 Then
@@ -129,7 +129,7 @@ Public Class cjTreeMult
             aCheckedWjfl(1) = aCheckedWjfl(1).Substring(0, aCheckedWjfl(1).Length - 1)
         ElseIf Me.Nodes.Count > 0 Then
             ' Nothing is checked but the tree has nodes: give the root name with an empty code.
-            aCheckedWjfl(0) = zc_BootName
+            aCheckedWjfl(0) = zc_RootName
         Else
             '没有任何分类类别.
         End If
@@ -155,21 +155,21 @@ Public Class cjTreeMult
         ' nNodChi is the code length. A node expands while nExpaChi*2 exceeds it: with nExpaChi 2,
         ' "FL" and "FL01" expand but "FL0102" does not. Children of an unexpanded node are not
         ' visited.
-        Dim oNodSun As TreeNode, nNodChi As Integer = oNod0.Name.Length - 2
+        Dim oNodSon As TreeNode, nNodChi As Integer = oNod0.Name.Length - 2
 
         If nExpaChi * 2 > nNodChi Then
             oNod0.Expand()
             If oNod0.Nodes Is Nothing OrElse oNod0.Nodes.Count <= 0 Then Exit Sub
 
-            For Each oNodSun In oNod0.Nodes
-                Me.z_ExpanChi(oNodSun, nExpaChi)
+            For Each oNodSon In oNod0.Nodes
+                Me.z_ExpanChi(oNodSon, nExpaChi)
             Next
         End If
     End Sub
 
     '''<summary>获取lpPareNode的cNodName节点的第一个父的节点.</summary>
     Private Function z_GetPareNode(ByVal oPareNode As TreeNode, ByVal cNodName As String) As TreeNode
-        Dim nPareLen As Integer = oPareNode.Name.Length, cAunNod As String, oSonNode As TreeNode
+        Dim nPareLen As Integer = oPareNode.Name.Length, cSonName As String, oSonNode As TreeNode
 
         ' Stop once cNodName is a direct child of oPareNode, that is, at most 2 chars longer than
         ' its key.
@@ -177,8 +177,8 @@ Public Class cjTreeMult
             Return oPareNode
         Else
             ' The next ancestor key is the prefix 2 chars longer than the parent key.
-            cAunNod = cNodName.Substring(0, nPareLen + 2)
-            oSonNode = oPareNode.Nodes(cAunNod)
+            cSonName = cNodName.Substring(0, nPareLen + 2)
+            oSonNode = oPareNode.Nodes(cSonName)
 
             Return Me.z_GetPareNode(oSonNode, cNodName)
         End If
@@ -199,8 +199,8 @@ Public Class cjTreeMult
         ' Any failure, such as a missing node or a too-short name, ends in returning Nothing.
         Try
             Dim nPareLen As Integer = oPareNode.Name.Length
-            Dim cAunNod As String = cNodName.Substring(0, nPareLen + 2)
-            Dim oSonNode As TreeNode = oPareNode.Nodes(cAunNod)
+            Dim cSonName As String = cNodName.Substring(0, nPareLen + 2)
+            Dim oSonNode As TreeNode = oPareNode.Nodes(cSonName)
 
             If cNodName.Length <= nPareLen + 2 Then
                 Return oSonNode
@@ -230,13 +230,13 @@ Public Class cjTreeMult
     '''     分类AB
     ''' 分类B</summary>
     Private Sub z_GetCheckNodes(ByVal oNode0 As TreeNode, ByVal aCheckedWjfl() As String)
-        Dim oNodeI As TreeNode, i As Integer
+        Dim oNodeI As TreeNode
 
         If oNode0.Checked Then
             ' Names are joined by "; " and codes (the key without "FL") by ",". Children are
             ' visited even below a checked node.
-            i = 0 : aCheckedWjfl(i) += oNode0.Text + "; "
-            i = 1 : aCheckedWjfl(i) += oNode0.Name.Substring(2) + ","
+            aCheckedWjfl(0) += oNode0.Text + "; "
+            aCheckedWjfl(1) += oNode0.Name.Substring(2) + ","
         End If
 
         If oNode0.Nodes Is Nothing OrElse oNode0.Nodes.Count <= 0 Then Exit Sub
@@ -307,7 +307,7 @@ Public Class cjTreeMult
         End If
     End Sub
 
-    Private Sub cjTreeEdit_AfterSelect(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles Me.AfterSelect
+    Private Sub cjTreeMult_AfterSelect(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles Me.AfterSelect
         Me.za_wjfl(0) = e.Node.Text : Me.za_wjfl(1) = e.Node.Name.Substring(2)
     End Sub
 

@@ -15,8 +15,8 @@ Public Class claPubunit
 
     '''<summary>创建Pubunit.xml文件.</summary>
     Private Shared Function CreaPubunitFile(ByVal cPubunitFile As String) As String
-        Dim cNodeValue, cXmlDeclar As String
-        Dim oXmlDeck As XmlDeclaration, oXmlTemp As XmlDocument
+        Dim cPubunitDir, cXmlDeclar As String
+        Dim oXmlDecl As XmlDeclaration, oXmlTemp As XmlDocument
         Dim oNodeBoot, oNodeSon As XmlElement
         ' Returns an empty string on success, otherwise the exception message. SavePubunit
         ' does not look at it.
@@ -24,16 +24,16 @@ Public Class claPubunit
 
         Try
             '生成文件
-            cNodeValue = Path.GetDirectoryName(cPubunitFile)
+            cPubunitDir = Path.GetDirectoryName(cPubunitFile)
             ' XmlDocument.Save fails if the folder does not exist, so the folder is created
             ' first.
-            If Not Directory.Exists(cNodeValue) Then Directory.CreateDirectory(cNodeValue)
+            If Not Directory.Exists(cPubunitDir) Then Directory.CreateDirectory(cPubunitDir)
 
             '生成xml文件声明行
             cXmlDeclar = "1.0"
             oXmlTemp = New XmlDocument()
-            oXmlDeck = oXmlTemp.CreateXmlDeclaration(cXmlDeclar, "utf-8", "")
-            oXmlTemp.AppendChild(oXmlDeck)
+            oXmlDecl = oXmlTemp.CreateXmlDeclaration(cXmlDeclar, "utf-8", "")
+            oXmlTemp.AppendChild(oXmlDecl)
 
             '加入根节点
             oNodeBoot = oXmlTemp.CreateElement("BootNode")

@@ -204,16 +204,16 @@ Public Class modFileSystem
         ' RenaChildDir_a. When no further tag is found, the rest is appended as it is.
         Do
             '开始下面的处理
-            Dim zi1zi As Integer = -1 '第一字符的位置属性
+            Dim nFg1Pos As Integer = -1 '第一字符的位置属性
             Dim nIndex1 As Integer = 0
 
             Do
                 nIndex1 = nIndex1 + 1
-                zi1zi = namStrings.AtC(cFg1, cStri, nIndex1)
-                If zi1zi < 0 Then Exit Do
+                nFg1Pos = namStrings.AtC(cFg1, cStri, nIndex1)
+                If nFg1Pos < 0 Then Exit Do
 
                 'True代表英文字母
-                Dim cZiMu1 As Char = cStri.Substring(zi1zi + 1, 1) '第一字符后面的一个字符
+                Dim cZiMu1 As Char = cStri.Substring(nFg1Pos + 1, 1) '第一字符后面的一个字符
                 ' Only a '<' followed by an ASCII letter opens a tag. Others, such as "< " or
                 ' "<?", are passed over.
                 If Asc(cZiMu1) >= 65 And Asc(cZiMu1) <= 90 Then
@@ -223,24 +223,24 @@ Public Class modFileSystem
                 End If
             Loop
 
-            Dim zi2zi As Integer = -1 '第二字符的位置
+            Dim nFg2Pos As Integer = -1 '第二字符的位置
 
 
-            If zi1zi >= 0 Then
-                Dim cStriyizhi As String = cStri.Substring(zi1zi)
+            If nFg1Pos >= 0 Then
+                Dim cStriFg1 As String = cStri.Substring(nFg1Pos)
 
-                zi2zi = cStriyizhi.IndexOf(cFg2)
-                If zi2zi >= 0 Then
-                    cStriZuo = cStri.Substring(0, zi1zi)
+                nFg2Pos = cStriFg1.IndexOf(cFg2)
+                If nFg2Pos >= 0 Then
+                    cStriZuo = cStri.Substring(0, nFg1Pos)
 
-                    ' Length zi2zi + 1 keeps the closing '>' inside the tag.
-                    cStriZz = cStri.Substring(zi1zi, zi2zi + 1)
+                    ' Length nFg2Pos + 1 keeps the closing '>' inside the tag.
+                    cStriZz = cStri.Substring(nFg1Pos, nFg2Pos + 1)
                     cStriZz = RenaChildDir_a(cStriZz, cWjjNameOld, cWjjNameNew)
-                    cStri = cStri.Substring(zi1zi + zi2zi + 1)
+                    cStri = cStri.Substring(nFg1Pos + nFg2Pos + 1)
                 End If
             End If
 
-            If zi1zi < 0 OrElse zi2zi < 0 Then
+            If nFg1Pos < 0 OrElse nFg2Pos < 0 Then
                 cStriZuo = cStri
                 cStriZz = ""
                 cStri = ""
@@ -265,23 +265,23 @@ Public Class modFileSystem
     ''' src="a_files/p.png" becomes src="b_files/p.png", while alt="a_files" stays.
     ''' </summary>
     Private Shared Function RenaChildDir_a(ByVal cStri As String, ByVal cWjjNameOld As String, ByVal cWjjNameNew As String) As String
-        Dim [cStr] As String = cStri
+        Dim cResult As String = cStri
 
-        Dim zCount As Integer = cWjjNameOld.Length
-        Dim zID As Integer = cStri.IndexOf(cWjjNameOld, StringComparison.CurrentCultureIgnoreCase)
+        Dim nOldLen As Integer = cWjjNameOld.Length
+        Dim nOldPos As Integer = cStri.IndexOf(cWjjNameOld, StringComparison.CurrentCultureIgnoreCase)
 
-        If zID >= 0 Then
-            Dim cChar1 As Char = cStri.Substring(zID - 1, 1)
-            Dim cChar2 As Char = cStri.Substring(zID + zCount, 1)
+        If nOldPos >= 0 Then
+            Dim cChar1 As Char = cStri.Substring(nOldPos - 1, 1)
+            Dim cChar2 As Char = cStri.Substring(nOldPos + nOldLen, 1)
 
             If cChar1 = "=" OrElse cChar1 = """" Then '="我的文件夹_files\1.htm"
                 If cChar2 = "/" OrElse cChar2 = "\" Then
-                    [cStr] = cStri.Substring(0, zID) & cWjjNameNew & cStri.Substring(zID + zCount)
+                    cResult = cStri.Substring(0, nOldPos) & cWjjNameNew & cStri.Substring(nOldPos + nOldLen)
                 End If
             End If
         End If
 
-        Return [cStr]
+        Return cResult
     End Function
 #End Region
 

@@ -86,17 +86,17 @@ Public Class modPkzip
         nResult = -1
 
         Try
-            Dim path As String = System.IO.Path.GetDirectoryName(cZipFile)
-            If System.IO.Directory.Exists(path) = False Then
-                System.IO.Directory.CreateDirectory(path)
+            Dim cZipPath As String = System.IO.Path.GetDirectoryName(cZipFile)
+            If System.IO.Directory.Exists(cZipPath) = False Then
+                System.IO.Directory.CreateDirectory(cZipPath)
             End If
             '未存在文件和创建，存在文件且覆盖
-            Dim FileMode As System.IO.FileMode = IO.FileMode.CreateNew
+            Dim enFileMode As System.IO.FileMode = IO.FileMode.CreateNew
             If System.IO.File.Exists(cZipFile) = True Then
-                FileMode = IO.FileMode.Truncate
+                enFileMode = IO.FileMode.Truncate
             End If
             Dim comLevel As Byte = 6
-            zipFile = New claZipFile(cZipFile, comLevel, FileMode)
+            zipFile = New claZipFile(cZipFile, comLevel, enFileMode)
             For nResult = 0 To arrFiles.Length - 1
                 If System.IO.File.Exists(arrFiles(nResult)) = True Then
                     zipFile.Add(arrFiles(nResult), arrRelaFiles(nResult))

@@ -131,9 +131,9 @@ Public Class modSxAutoValue
             cRtn = struRtn.sxzd
         Else
             Dim cFind As String = "sx_zd='" & struRtn.sxzd & "'"
-            Dim dtr() As DataRow = wj1bView.Table.Select(cFind)
+            Dim aRow() As DataRow = wj1bView.Table.Select(cFind)
             ' GetUpperBound(0) is -1 when no row matched.
-            If dtr.GetUpperBound(0) >= 0 Then
+            If aRow.GetUpperBound(0) >= 0 Then
                 cRtn = struRtn.sxzd
             End If
         End If
@@ -194,9 +194,9 @@ Public Class modSxAutoValue
     Public Shared Function GetLjwjSize(ByVal cFileNames As String) As Integer
         Dim nRtn As Integer = 0
         Dim strArr() As String = namArrays.StrToArr(cFileNames, False)
-        Dim nUB As Integer = strArr.Length
+        Dim nCount As Integer = strArr.Length
         Dim cFgf As String = "~,~"
-        For ni As Integer = 0 To nUB - 1
+        For ni As Integer = 0 To nCount - 1
             Dim cFjTmp As String = namStrings.GetFgfRight(strArr(ni), cFgf)
             nRtn += Val(namStrings.GetFgfLeft(cFjTmp, cFgf))
         Next

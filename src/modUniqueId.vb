@@ -16,18 +16,18 @@ Public Class modUniqueId
         Dim cPre As String
         Dim cMid As String
         Dim cSuf As String
-        Dim nSuiab6 As Integer = 0
+        Dim nPart As Integer = 0
         Dim cZchm As String = claZchm.GetZCHM1()
         If cZchm.Length >= 6 Then
-            nSuiab6 = Val(cZchm.Substring(cZchm.Length - 6))
+            nPart = Val(cZchm.Substring(cZchm.Length - 6))
         Else
-            nSuiab6 = Int(Rnd() * 1000000)
+            nPart = Int(Rnd() * 1000000)
         End If
-        cPre = namEnvironment.Base10ToBase(nSuiab6, 36)
+        cPre = namEnvironment.Base10ToBase(nPart, 36)
         cMid = namEnvironment.Base10ToBase(nValue, 36)
 
-        nSuiab6 = Int(Rnd() * 100000)
-        cSuf = namEnvironment.Base10ToBase(nSuiab6, 36)
+        nPart = Int(Rnd() * 100000)
+        cSuf = namEnvironment.Base10ToBase(nPart, 36)
         cRtn = cPre & cMid & cSuf
         ' A long middle part pushes the suffix, and possibly part of the middle, past 18
         ' characters, where it is cut.
