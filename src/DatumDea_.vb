@@ -460,7 +460,7 @@ Public Class DatumDea_
                 Else
                     cFLjsnr = ""
                 End If
-                If nJsgx1 = 121 Then  'ALLNOLIKE(全部不含)  
+                If nJsgx1 = DataBase.conEqual Then  'ALLNOLIKE(全部不含)  
                     If cFLjsnr = "" Then
                         cTh_sql = cJszd1 & "='" & cJsnr1 & "'"
                     Else
@@ -1227,7 +1227,7 @@ Public Class DatumDea_
     ''' </summary>
     ''' <param name="enXmQx">项目权限:0无,同组或隐含全部,2本人,3复制附件最大，移动有限制 4对所有资料有完全的附件移动及删除权限;</param>
     ''' <param name="cFjOper_jh">"源文件路径~,~目标文件路径"</param>
-    ''' <param name="nDetail">操作代号：21:删除本地资料的文件，22:删除文件夹, 23:覆盖复制(即本地覆盖现有)，24:复制不覆盖(即本地不覆盖现有) '25:移动覆盖 26:系统移动 '27:删除服中心文件 28:删除文件中心中的文件夹 </param>
+    ''' <param name="nDetail">操作代号：DeleteFile、DeleteFolder、RenameFile、RenameFolder，其余不操作</param>
     ''' <returns>返回：文件复制只传入cSouPath1,cTarPath2</returns>
     ''' <remarks>详情请参见FileSysOperation:
     ''' 如果nOper2>0,返回无意义文字,nOper2<=0,返回主要操作信息
@@ -1240,8 +1240,8 @@ Public Class DatumDea_
 
         Dim cResult As String = Nothing
 
-        If nDetail >= 21 AndAlso nDetail <= 22 _
-            OrElse nDetail >= 27 AndAlso nDetail <= 28 Then  '删除展现资料，包括文件夹
+        If nDetail >= Enums.DatumOperDetail.DeleteFile AndAlso nDetail <= Enums.DatumOperDetail.DeleteFolder _
+            OrElse nDetail >= Enums.DatumOperDetail.RenameFile AndAlso nDetail <= Enums.DatumOperDetail.RenameFolder Then  '删除或重命名文件、文件夹
 
             Dim cSouPath1 As String '源文件位置，即本地路径，格式：C:\Temp\20080511002769\Slwl_fj\Ljwj_3\fj11.doc
             Dim cTarPath2 As String  '目标文件位置，格式：C:\Program Files\
@@ -1281,7 +1281,7 @@ Public Class DatumDea_
                                         ByVal cTargetF As String, _
                                         ByVal nDetail As Enums.DatumOperDetail) As String
         Dim cResult As String = Nothing
-        If nDetail < 23 OrElse nDetail > 26 Then Return Nothing
+        If nDetail < Enums.DatumOperDetail.CopyFile OrElse nDetail > Enums.DatumOperDetail.MoveFolder Then Return Nothing
         If enXmQx2 >= Enums.XmAccessQx.修改自建 Then
             Dim bQxOk As Boolean = False
             If enXmQx1 = Enums.XmAccessQx.完全 Then
@@ -1293,7 +1293,7 @@ Public Class DatumDea_
                 If n1 > 0 AndAlso cSourceF.Length > n1 + "\Slwl_fj\Ljwj_".Length + 4 Then
                     bQxOk = True
                 End If
-            ElseIf enXmQx1 >= Enums.XmAccessQx.只读 AndAlso nDetail <= 24 Then
+            ElseIf enXmQx1 >= Enums.XmAccessQx.只读 AndAlso nDetail <= Enums.DatumOperDetail.CopyFolder Then
                 bQxOk = True
             End If
             If bQxOk = True Then

@@ -14,7 +14,7 @@ Public Class DatumDeal
         ' falls to the _m handler and any other number goes to _s. The Double from Val is rounded
         ' into the Integer, so 0.4 also counts as 0 and 0.6 as 1.
         Dim nSjkType As Integer = Val(DatumDea_.z_SplitXxkMm(cXxkMm, 3))
-        If nSjkType = 0 Then
+        If nSjkType = Enums.SjkTYpe.mdf Then
             Return DatumDeal0_m.GetDataSet(cXxkMm, cConnPara_jh, aSqlComma, nFlag)
         Else
             Return DatumDeal0_s.GetDataSet(cXxkMm, cConnPara_jh, aSqlComma, nFlag)
@@ -25,7 +25,7 @@ Public Class DatumDeal
 
     Public Function GetXmDataSet(ByVal cXxkMm As String, ByVal cConnPara_jh As String, ByVal cNoBmc_jh As String, ByVal nFlag As Integer) As DataSet
         Dim nSjkType As Integer = Val(DatumDea_.z_SplitXxkMm(cXxkMm, 3))
-        If nSjkType = 0 Then
+        If nSjkType = Enums.SjkTYpe.mdf Then
             Return DatumDeal0_m.GetXmDataSet(cXxkMm, cConnPara_jh, cNoBmc_jh, nFlag)
         Else
             Return DatumDeal0_s.GetXmDataSet(cXxkMm, cConnPara_jh, cNoBmc_jh, nFlag)
@@ -42,7 +42,7 @@ Public Class DatumDeal
         ' Each method repeats the same two-way test, so every value other than 0 lands on _s;
         ' adding another backend means changing every method here.
         Dim nSjkType As Integer = Val(DatumDea_.z_SplitXxkMm(cXxkMm, 3))
-        If nSjkType = 0 Then
+        If nSjkType = Enums.SjkTYpe.mdf Then
             Return DatumDeal0_m.DatumAccess(cXxkMm, cConnPara_jh, selCommandStr, dsTbName)
         Else
             Return DatumDeal0_s.DatumAccess(cXxkMm, cConnPara_jh, selCommandStr, dsTbName)
@@ -51,7 +51,7 @@ Public Class DatumDeal
 
     Public Function GetWj1DataSet(ByVal cXxkMm As String, ByVal cConnPara_jh As String, ByVal cWj1Name As String, ByVal cFieldList As String, ByVal cWhere As String, ByVal cSortFD_jh As String, ByVal nStartNu As Integer, ByVal nRecCount As Integer) As DataSet
         Dim nSjkType As Integer = Val(DatumDea_.z_SplitXxkMm(cXxkMm, 3))
-        If nSjkType = 0 Then
+        If nSjkType = Enums.SjkTYpe.mdf Then
             Return DatumDeal0_m.GetWj1DataSet(cXxkMm, cConnPara_jh, cWj1Name, cFieldList, cWhere, cSortFD_jh, nStartNu, nRecCount)
         Else
             Return DatumDeal0_s.GetWj1DataSet(cXxkMm, cConnPara_jh, cWj1Name, cFieldList, cWhere, cSortFD_jh, nStartNu, nRecCount)
@@ -59,7 +59,7 @@ Public Class DatumDeal
     End Function
     Public Function GetWj1Table(ByVal cXxkMm As String, ByVal cConnPara_jh As String, ByVal cWj1Name As String, ByVal cFieldList As String, ByVal cWhere As String, ByVal cSortFD_jh As String, ByVal nStartNu As Integer, ByVal nRecCount As Integer) As DataTable
         Dim nSjkType As Integer = Val(DatumDea_.z_SplitXxkMm(cXxkMm, 3))
-        If nSjkType = 0 Then
+        If nSjkType = Enums.SjkTYpe.mdf Then
             Return DatumDeal0_m.GetWj1Table(cXxkMm, cConnPara_jh, cWj1Name, cFieldList, cWhere, cSortFD_jh, nStartNu, nRecCount)
         Else
             Return DatumDeal0_s.GetWj1Table(cXxkMm, cConnPara_jh, cWj1Name, cFieldList, cWhere, cSortFD_jh, nStartNu, nRecCount)
@@ -67,7 +67,7 @@ Public Class DatumDeal
     End Function
     Public Function GetHbjsCount(ByVal cXxkMm As String, ByVal cConnPara_jh As String, ByVal cWher_jh As String) As Integer
         Dim nSjkType As Integer = Val(DatumDea_.z_SplitXxkMm(cXxkMm, 3))
-        If nSjkType = 0 Then
+        If nSjkType = Enums.SjkTYpe.mdf Then
             Return DatumDeal0_m.GetHbjsCount(cXxkMm, cConnPara_jh, cWher_jh)
         Else
             Return DatumDeal0_s.GetHbjsCount(cXxkMm, cConnPara_jh, cWher_jh)
@@ -75,7 +75,7 @@ Public Class DatumDeal
     End Function
     Public Function DatumOperate(ByVal cXxkMm As String, ByVal cConnPara_jh As String, ByVal selCommandStr As String, ByVal nDetail As Enums.DatumOperDetail) As Object
         Dim nSjkType As Integer = Val(DatumDea_.z_SplitXxkMm(cXxkMm, 3))
-        If nSjkType = 0 Then
+        If nSjkType = Enums.SjkTYpe.mdf Then
             Return DatumDeal0_m.DatumOperate(cXxkMm, cConnPara_jh, selCommandStr, nDetail)
         Else
             Return DatumDeal0_s.DatumOperate(cXxkMm, cConnPara_jh, selCommandStr, nDetail)
@@ -84,7 +84,7 @@ Public Class DatumDeal
     End Function
     Public Function DatumOpera2(ByVal cXxkMm As String, ByVal cConnPara_jh As String, ByVal arrCommandStr() As String, ByVal nDetail As Enums.DatumOperDetail) As String
         Dim nSjkType As Integer = Val(DatumDea_.z_SplitXxkMm(cXxkMm, 3))
-        If nSjkType = 0 Then
+        If nSjkType = Enums.SjkTYpe.mdf Then
             Return DatumDeal0_m.DatumOpera2(cXxkMm, cConnPara_jh, arrCommandStr, nDetail)
         Else
             Return DatumDeal0_s.DatumOpera2(cXxkMm, cConnPara_jh, arrCommandStr, nDetail)
@@ -93,7 +93,7 @@ Public Class DatumDeal
 
     Public Function DatumOpera3(ByVal cXxkMm As String, ByVal cConnPara_jh As String, ByVal arrCommandStr() As String, ByVal arrParaStri() As String, ByVal nDetail As Enums.DatumOperDetail) As String
         Dim nSjkType As Integer = Val(DatumDea_.z_SplitXxkMm(cXxkMm, 3))
-        If nSjkType = 0 Then
+        If nSjkType = Enums.SjkTYpe.mdf Then
             Return DatumDeal0_m.DatumOpera3(cXxkMm, cConnPara_jh, arrCommandStr, arrParaStri, nDetail)
         Else
             Return DatumDeal0_s.DatumOpera3(cXxkMm, cConnPara_jh, arrCommandStr, arrParaStri, nDetail)
@@ -102,7 +102,7 @@ Public Class DatumDeal
 
     Public Function DatumParaExecute(ByVal cXxkMm As String, ByVal cConnPara_jh As String, ByVal selCommandStr As String, ByVal cPara1 As String, ByVal nBh As Enums.DatumOperDetail) As Integer
         Dim nSjkType As Integer = Val(DatumDea_.z_SplitXxkMm(cXxkMm, 3))
-        If nSjkType = 0 Then
+        If nSjkType = Enums.SjkTYpe.mdf Then
             Return DatumDeal0_m.DatumParaExecute(cXxkMm, cConnPara_jh, selCommandStr, cPara1, nBh)
         Else
             Return DatumDeal0_s.DatumParaExecute(cXxkMm, cConnPara_jh, selCommandStr, cPara1, nBh)
@@ -113,7 +113,7 @@ Public Class DatumDeal
         ' Only the source descriptor picks the handler; cTargetMm is passed on but not read here,
         ' so the target's own backend flag never affects which handler runs.
         Dim nSjkType As Integer = Val(DatumDea_.z_SplitXxkMm(cSourceMm, 3))
-        If nSjkType = 0 Then
+        If nSjkType = Enums.SjkTYpe.mdf Then
             Return DatumDeal0_m.DatumFjToFj(cSourceMm, cConnPara_jh1, cSourceF, cTargetMm, cConnPara_jh2, cTargetF, nDetail)
         Else
             Return DatumDeal0_s.DatumFjToFj(cSourceMm, cConnPara_jh1, cSourceF, cTargetMm, cConnPara_jh2, cTargetF, nDetail)
