@@ -1,5 +1,5 @@
-' 第10项（SQL、DDL 与行辅助：DataBase、DatumDea_ 的语句生成与权限规则）与
-' 第14项（ID、排序串、自动值字段、枚举名：modUniqueId、modSortField、modSxAutoValue、modEnum）
+' SQL、DDL 与行辅助（DataBase、DatumDea_ 的语句生成与权限规则）与
+' ID、排序串、自动值字段、枚举名（modUniqueId、modSortField、modSxAutoValue、modEnum）
 Public Class BuilderRuleTests
     Private Const cEsc As String = " Escape '$'"
 
@@ -19,7 +19,7 @@ Public Class BuilderRuleTests
 
     Private Shared ReadOnly oView As DataView = DataBase.z_CreaWj1bView(New String(,) {{"标题", "WJ1_C01", "40"}, {"用户名称", "WJ1_C99", "24"}, {"日期", "WJ1_T03", "0"}})
 
-    ' ---------- 第10项：DataBase 行与 DDL ----------
+    ' ---------- DataBase 行与 DDL ----------
     <Fact> Public Sub InsertFdValExpe_WritesTrimmedQuotedValuesAndLeavesOutExcludedAndTmpColumns()
         Dim oTable As DataTable = Tb("cName:S", "nNum:I", "dDate:T", "lFlag:B", "uniquekey:S", "Tmp_x:S", "y_tmp:S")
         Dim oRow As DataRow = oTable.Rows.Add(" O'Brien ", 5, New DateTime(2024, 5, 1, 10, 11, 12), True, "k", "t", "t")
@@ -68,7 +68,7 @@ Public Class BuilderRuleTests
         Assert.Equal(New String("中"c, nChars) & "... ", DataBase.Wj1Title(oTable.Rows.Add(New String("中"c, 50), "k4", "", "", "", "", "")))
     End Sub
 
-    ' ---------- 第10项：DatumDea_ 语句生成 ----------
+    ' ---------- DatumDea_ 语句生成 ----------
     <Fact> Public Sub GetWj1SqlComm_00_PagesMdfWithTopThenNotInAndSdfWithOffset()
         Assert.Equal("Select Top (10) * From wj1_002 Where 1=1 ORDER BY rqsj DESC",
                      DatumDea_.GetWj1SqlComm_00(SjkTYpe.mdf, "wj1_002", "*", "1=1", "", 1, 10))
@@ -168,7 +168,7 @@ Public Class BuilderRuleTests
         Assert.Equal({"1", "rqsj", "0", "k1", ""}, {nJstj.ToString, cJszd, nJsgx.ToString, cJsnr1, cJsnr2})
     End Sub
 
-    ' ---------- 第10项：权限与状态规则 ----------
+    ' ---------- 权限与状态规则 ----------
     <Fact> Public Sub z_XxkIsFull_Thresholds()
         Assert.Equal({XxkIsFull.NoFull, XxkIsFull.NearFull, XxkIsFull.NearFull, XxkIsFull.IsFull, XxkIsFull.IsFull, XxkIsFull.OverFull},
                      {DatumDea_.z_XxkIsFull("899"), DatumDea_.z_XxkIsFull("900"), DatumDea_.z_XxkIsFull("999"),
@@ -245,7 +245,7 @@ Public Class BuilderRuleTests
                                     DatumDea_.z_GetWjnrQx("20080808090807032"), DatumDea_.z_GetWjnrQx(Nothing)})
     End Sub
 
-    ' ---------- 第14项 ----------
+    ' ---------- ID、排序串、自动值字段、枚举名 ----------
     <Fact> Public Sub UniqueStr_IsAtMost18CharsAndNewEachCall()
         Dim aKey As New HashSet(Of String)
         For i As Integer = 1 To 300

@@ -1,4 +1,4 @@
-' 作业 11 文件及其附属（网页 _files/.files 文件夹、Word 预览）、12 压缩、13 未注册、15 字体设置文件、16 控件
+' 文件及其附属（网页 _files/.files 文件夹、Word 预览）、压缩、未注册、字体设置文件、控件
 Public Class FileZipControlTests
     Implements IDisposable
     Private ReadOnly cDir As String = Path.Combine(Path.GetTempPath(), "fzc_" & Guid.NewGuid.ToString("N"))
