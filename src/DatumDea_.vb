@@ -838,18 +838,18 @@ Public Class DatumDea_
                                            ByRef cJsnr1 As String, ByRef cJsnr2 As String) As Boolean
         Dim bResult As Boolean = True
         Dim cFgf1 As String = "~,~"
-        Dim Temp1 As String
+        Dim cRest As String
         Try
-            Temp1 = cJstj_jh
-            nJstj1 = Val(GetFgfLeft(Temp1, cFgf1))
-            Temp1 = GetFgfRight(Temp1, cFgf1)
-            cJszd1 = GetFgfLeft(Temp1, cFgf1)
-            Temp1 = GetFgfRight(Temp1, cFgf1)
-            nJsgx1 = Val(GetFgfLeft(Temp1, cFgf1))
-            Temp1 = GetFgfRight(Temp1, cFgf1)
-            cJsnr1 = GetFgfLeft(Temp1, cFgf1)
-            If Temp1.IndexOf(cFgf1) >= 0 Then
-                cJsnr2 = GetFgfRight(Temp1, cFgf1)
+            cRest = cJstj_jh
+            nJstj1 = Val(GetFgfLeft(cRest, cFgf1))
+            cRest = GetFgfRight(cRest, cFgf1)
+            cJszd1 = GetFgfLeft(cRest, cFgf1)
+            cRest = GetFgfRight(cRest, cFgf1)
+            nJsgx1 = Val(GetFgfLeft(cRest, cFgf1))
+            cRest = GetFgfRight(cRest, cFgf1)
+            cJsnr1 = GetFgfLeft(cRest, cFgf1)
+            If cRest.IndexOf(cFgf1) >= 0 Then
+                cJsnr2 = GetFgfRight(cRest, cFgf1)
             Else
                 cJsnr2 = ""
             End If
@@ -1007,10 +1007,10 @@ Public Class DatumDea_
     Public Shared Function GetRelaFj(ByVal aFjPath() As String, ByVal nFlag As Integer) As String
         Dim cResult As String = ""
         If aFjPath Is Nothing OrElse aFjPath.Length <= 0 Then Return ""
-        Dim cSjkName As String = "\Slwl_fj\"
-        Dim n1 As Integer = aFjPath(0).LastIndexOf(cSjkName, StringComparison.CurrentCultureIgnoreCase)
+        Dim cFjDirName As String = "\Slwl_fj\"
+        Dim n1 As Integer = aFjPath(0).LastIndexOf(cFjDirName, StringComparison.CurrentCultureIgnoreCase)
         If n1 < 0 Then Return ""
-        Dim n2 As Integer = n1 + cSjkName.Length
+        Dim n2 As Integer = n1 + cFjDirName.Length
 
         Dim cFgf1 As String = "~,~"
         Dim cFgf2 As String
